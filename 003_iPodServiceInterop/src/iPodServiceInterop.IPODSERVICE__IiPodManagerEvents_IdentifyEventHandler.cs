@@ -5,7 +5,6 @@ namespace iPodServiceInterop
 	/// <summary>
 	/// The int result goes back to the service as the reply to its Identify query.
 	/// </summary>
-	[TypeLibType(16)]
 	[ComVisible(false)]
 	public delegate int _IiPodManagerEvents_IdentifyEventHandler();
 }

@@ -5,7 +5,6 @@ namespace iPodServiceInterop
 	/// <summary>
 	/// Enum-like arguments arrive as raw ints; cast to the matching enum when reading them.
 	/// </summary>
-	[TypeLibType(16)]
 	[ComVisible(false)]
 	public delegate void _IiPodManagerEvents_OnDBChangedEventHandler([In] [ComAliasName("iPodServiceInterop.HDB")] int HDB, [In] [ComAliasName("iPodServiceInterop.IPODAPPID")] int changingApp, [In] [ComAliasName("iPodServiceInterop.EDBNotification")] int notification, [In] int handleToModifiedData);
 }

@@ -232,7 +232,7 @@ namespace Lorleto
                     queryList = Process.GetProcesses();
                     Console.WriteLine("6");
                     foreach (Process p in queryList)
-                        if (p.ProcessName == "iTunesHelper")
+                        if (!p.HasExited && p.ProcessName == "iTunesHelper")
                         {
                             Console.WriteLine("7");
                             ret = false;
