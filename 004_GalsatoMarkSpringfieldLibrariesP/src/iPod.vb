@@ -59,6 +59,7 @@ Public Class iPod
         iPodnano2GSilver
         iPodnano2GBlack
         iPodnano2GPRODUCTRED
+        iPodTouch
     End Enum
 #End Region
 #Region "Private data members"
