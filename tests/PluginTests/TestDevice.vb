@@ -102,4 +102,9 @@ Public Class Dialogs
         End Try
         Return seen
     End Function
+
+    ''' <summary>Clicks the named button anywhere on Parent.</summary>
+    Public Shared Sub Click(ByVal Parent As Control, ByVal Name As String)
+        CType(Parent.Controls.Find(Name, True)(0), Button).PerformClick()
+    End Sub
 End Class
