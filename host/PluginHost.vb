@@ -3,13 +3,18 @@
 ''' BasePlugin class for a device folder and shows it in a window with its custom button, and a
 ''' status line and progress bar fed by its message and progress events. It sets no licence flag.
 ''' </summary>
-Module PluginHost
+Public Module PluginHost
     Private Plugin As BasePlugin
     Private ReadOnly lblStatus As New Label With {.Dock = DockStyle.Fill}
     Private ReadOnly prgProgress As New ProgressBar With {.Dock = DockStyle.Right, .Width = 200, .Visible = False}
     Private ReadOnly btnCancel As New Button With {.Dock = DockStyle.Right, .Text = "Cancel", .Visible = False}
 
     Sub Main(ByVal args() As String)
+        Application.Run(CreateWindow(args))
+    End Sub
+
+    ''' <summary>The window for the arguments PLUGIN.dll DEVICEFOLDER [touch].</summary>
+    Public Function CreateWindow(ByVal args() As String) As Form
         Dim drive As String = IO.Path.GetFullPath(args(1)).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
         Dim pluginType As Type = Reflection.Assembly.LoadFrom(args(0)).GetTypes.First(Function(t) t.IsSubclassOf(GetType(BasePlugin)))
         Plugin = CType(Activator.CreateInstance(pluginType), BasePlugin)
@@ -53,8 +58,8 @@ Module PluginHost
         pnlStatus.Controls.AddRange(New Control() {lblStatus, prgProgress, btnCancel})
         Dim frmHost As New Form With {.Text = iPod.GetiPodName(drive), .Size = New Size(700, 500)}
         frmHost.Controls.AddRange(New Control() {Plugin, btnCustom, pnlStatus})
-        Application.Run(frmHost)
-    End Sub
+        Return frmHost
+    End Function
 
     Private Sub ShowStatus(ByVal Text As String, ByVal DisplayCancelButton As Boolean)
         lblStatus.Text = Text
