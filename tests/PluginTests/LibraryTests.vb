@@ -18,6 +18,8 @@ Public Class LibraryTests
     <Fact>
     Public Sub iPodTypeComesFromSysInfoTheniTunesSD()
         Dim drive As String = TestDevice.NewTempFolder()
+        ' No Windows service manager here: the service counts as not running, and its lookup finds no type.
+        Assert.False(iPod.IsiPodServiceRunning())
         Assert.Equal(iPod.iPodTypes.iPodUnknown, New iPod(drive).iPodType)
         Directory.CreateDirectory(drive & "iPod_Control/iTunes")
         File.WriteAllBytes(drive & "iPod_Control/iTunes/iTunesSD", New Byte(3) {})
