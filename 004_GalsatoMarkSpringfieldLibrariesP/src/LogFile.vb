@@ -1,7 +1,9 @@
 ''' <summary>Appends to Log.txt beside the settings, in the user's application-data folder.</summary>
 Public Class LogFile
+    Private Shared ReadOnly LogPath As String = IO.Path.Combine(Application.UserAppDataPath, "Log.txt")
+
     Private Shared Sub Append(ByVal Text As String)
-        IO.File.AppendAllText(IO.Path.Combine(Application.UserAppDataPath, "Log.txt"), Date.Now.ToString("s") & " " & Text & Environment.NewLine)
+        IO.File.AppendAllText(LogPath, Date.Now.ToString("s") & " " & Text & Environment.NewLine)
     End Sub
 
     Public Shared Sub WriteDebugLog(ByVal Text As String)
