@@ -79,8 +79,10 @@ namespace Lorleto
                             string ProcessNameToWaitToExit = args[3];
                             string AppPathToRunAfterUpgrade = args[4];
 
-                            Program.InstallUpgrade(UpgradeDirectory, DestinationDirectory, ProcessNameToWaitToExit, AppPathToRunAfterUpgrade);
-                            ret = 0;
+                            if (Program.InstallUpgrade(UpgradeDirectory, DestinationDirectory, ProcessNameToWaitToExit, AppPathToRunAfterUpgrade))
+                            {
+                                ret = 0;
+                            }
                         }
                         break;
 
@@ -154,10 +156,12 @@ namespace Lorleto
                         Process iTProc = Process.Start(itunesProcessInfo);
                         iTProc.WaitForInputIdle(60000);
                         bool iTResponding = false;
+                        DateTime giveUp = DateTime.Now.AddMilliseconds(60000);
                         do
                         {
+                            iTProc.Refresh();
                             iTResponding = iTProc.Responding;
-                        } while (!iTResponding);
+                        } while (!iTResponding && !iTProc.WaitForExit(500) && DateTime.Now < giveUp);
                         iTProc.WaitForExit(20000);
                         ret = true;
                     }
@@ -221,6 +225,7 @@ namespace Lorleto
                         Console.WriteLine("3");
                         ok = true;
                         p.Kill();
+                        p.WaitForExit(30000);
                         Console.WriteLine("4");
                         break;
                     }
@@ -348,7 +353,7 @@ namespace Lorleto
 
         //Takes a zip file downloaded by the app and unzips
         //Uses SharpZipLib
-        private static void InstallUpgrade(string UpgradeDirectory, string DestinationDirectory, string ProcessNameToWaitToExit, string AppPathToRunAfterUpgrade)
+        private static bool InstallUpgrade(string UpgradeDirectory, string DestinationDirectory, string ProcessNameToWaitToExit, string AppPathToRunAfterUpgrade)
         {
             //This allows us to wait for the main app to close and avoid error messages on file overwrite
             bool ok = true;
@@ -370,30 +375,46 @@ namespace Lorleto
                 if (Directory.Exists(UpgradeDirectory))
                 {
                     string[] files = Directory.GetFiles(UpgradeDirectory, "*.zip");
+                    //the running files are moved aside once, before the first extraction
+                    bool movedAside = false;
                     foreach (string file in files)
                     {
+                        string EXEFile = System.Reflection.Assembly.GetExecutingAssembly().Location;
+                        string EXEfileDirectory = Path.GetDirectoryName(EXEFile);
+                        string SharpZipLib = EXEfileDirectory + "\\ICSharpCode.SharpZipLib.dll";
                         try
                         {
-                            string EXEFile = System.Reflection.Assembly.GetExecutingAssembly().Location;
-                            string EXEfileDirectory = Path.GetDirectoryName(EXEFile);
-                            string SharpZipLib = EXEfileDirectory + "\\ICSharpCode.SharpZipLib.dll";
                             FastZip fz = new FastZip();
-                            if (File.Exists(EXEFile + ".old"))
-                                File.Delete(EXEFile + ".old");
-                            if (File.Exists(SharpZipLib + ".old"))
-                                File.Delete(SharpZipLib + ".old");
-                            File.Move(EXEFile, EXEFile + ".old");
-                            File.Move(SharpZipLib, SharpZipLib + ".old");
+                            if (!movedAside)
+                            {
+                                if (File.Exists(EXEFile + ".old"))
+                                    File.Delete(EXEFile + ".old");
+                                if (File.Exists(SharpZipLib + ".old"))
+                                    File.Delete(SharpZipLib + ".old");
+                                File.Move(EXEFile, EXEFile + ".old");
+                                File.Move(SharpZipLib, SharpZipLib + ".old");
+                                movedAside = true;
+                            }
                             fz.ExtractZip(file, DestinationDirectory, "");
                             File.Delete(file);
                         }
                         catch (Exception)
                         {
+                            //put back what was moved aside and not replaced, and report the failure
+                            if (!File.Exists(SharpZipLib) && File.Exists(SharpZipLib + ".old"))
+                                File.Move(SharpZipLib + ".old", SharpZipLib);
+                            if (!File.Exists(EXEFile) && File.Exists(EXEFile + ".old"))
+                            {
+                                File.Move(EXEFile + ".old", EXEFile);
+                                movedAside = false;
+                            }
+                            ok = false;
                         }
                     }
                 }
                 Process.Start(AppPathToRunAfterUpgrade);
             }
+            return ok;
         }
 
         private static bool CopyFile(string SourceFilePath, string DestinationFilePath)

@@ -16,6 +16,15 @@ public class LorletoTests
         return dir;
     }
 
+    // A program that only leaves Marker behind, to show that it was started.
+    static string MarkerProgram(string dir, string marker)
+    {
+        string script = Path.Combine(dir, "app.sh");
+        File.WriteAllText(script, "#!/bin/sh\ntouch '" + marker + "'\n");
+        Process.Start("chmod", "+x \"" + script + "\"").WaitForExit();
+        return script;
+    }
+
     // Runs the exe under Mono as a user does, with MONO_IOMAP=all for its backslash paths.
     static int Run(string exe, params string[] args)
     {
@@ -56,17 +65,46 @@ public class LorletoTests
         File.WriteAllText(Path.Combine(content, "new.txt"), "new version");
         new FastZip().CreateZip(Path.Combine(upgrade, "update.zip"), content, false, "");
         string marker = Path.Combine(dir, "started");
-        string script = Path.Combine(dir, "app.sh");
-        File.WriteAllText(script, "#!/bin/sh\ntouch '" + marker + "'\n");
-        Process.Start("chmod", "+x \"" + script + "\"").WaitForExit();
 
-        Assert.Equal(0, Run(Path.Combine(appDir, "Lorleto.exe"), "upg", upgrade, dest, "NoSuchProcessHere", script));
+        Assert.Equal(0, Run(Path.Combine(appDir, "Lorleto.exe"), "upg", upgrade, dest, "NoSuchProcessHere", MarkerProgram(dir, marker)));
 
         Assert.Equal("new version", File.ReadAllText(Path.Combine(dest, "new.txt")));
         Assert.False(File.Exists(Path.Combine(upgrade, "update.zip")));
         Assert.True(File.Exists(Path.Combine(appDir, "Lorleto.exe.old")));
         for (int i = 0; i < 100 && !File.Exists(marker); i++)
             Thread.Sleep(100);
+        Assert.True(File.Exists(marker));
+    }
+
+    [Fact]
+    public void UpgReportsAFailedExtractionAndPutsTheProgramBack()
+    {
+        string dir = NewTempDir();
+        string upgrade = Path.Combine(dir, "upgrade");
+        Directory.CreateDirectory(upgrade);
+        foreach (string name in new[] { "Lorleto.exe", "ICSharpCode.SharpZipLib.dll" })
+            File.Copy(Path.Combine(ExeDir, name), Path.Combine(dir, name));
+        File.WriteAllText(Path.Combine(upgrade, "update.zip"), "not a zip");
+
+        Assert.Equal(1, Run(Path.Combine(dir, "Lorleto.exe"), "upg", upgrade, dir, "NoSuchProcessHere", "/bin/true"));
+
+        Assert.True(File.Exists(Path.Combine(dir, "Lorleto.exe")));
+        Assert.True(File.Exists(Path.Combine(dir, "ICSharpCode.SharpZipLib.dll")));
+    }
+
+    [Fact]
+    public void SitStartsTheRegisteredProgramAndReturnsWhenItHasExited()
+    {
+        // Mono's emulated registry, one folder a key, names the program that stands for iTunes.
+        string dir = NewTempDir();
+        string command = Path.Combine(dir, "ClassesRoot", "applications", "itunes.exe", "shell", "open", "command");
+        Directory.CreateDirectory(command);
+        string marker = Path.Combine(dir, "started");
+        File.WriteAllText(Path.Combine(command, "values.xml"),
+            "<values><value name=\"\" type=\"string\">&quot;" + MarkerProgram(dir, marker) + "&quot;</value></values>");
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", dir);
+
+        Assert.Equal(0, Run(Path.Combine(ExeDir, "Lorleto.exe"), "sit"));
         Assert.True(File.Exists(marker));
     }
 
