@@ -65,8 +65,8 @@ namespace iPodServiceInterop
             lock (this)
             {
                 // The count is read before RemoveAt shrinks the list. It stays valid because the
-                // loop breaks right after a removal.
-                int count = this.m_aEventSinkHelpers.Count;
+                // loop breaks right after a removal. With no list (no subscribers) it is 0.
+                int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
                 for (int i = 0; i < count; i++)
                 {
                     _IiPodManagerEvents_SinkHelper helper = (_IiPodManagerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -112,7 +112,7 @@ namespace iPodServiceInterop
         {
             lock (this)
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
                 for (int i = 0; i < count; i++)
                 {
                     _IiPodManagerEvents_SinkHelper helper = (_IiPodManagerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -153,7 +153,7 @@ namespace iPodServiceInterop
         {
             lock (this)
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
                 for (int i = 0; i < count; i++)
                 {
                     _IiPodManagerEvents_SinkHelper helper = (_IiPodManagerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -194,7 +194,7 @@ namespace iPodServiceInterop
         {
             lock (this)
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
                 for (int i = 0; i < count; i++)
                 {
                     _IiPodManagerEvents_SinkHelper helper = (_IiPodManagerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -235,7 +235,7 @@ namespace iPodServiceInterop
         {
             lock (this)
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
                 for (int i = 0; i < count; i++)
                 {
                     _IiPodManagerEvents_SinkHelper helper = (_IiPodManagerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -266,7 +266,7 @@ namespace iPodServiceInterop
 
         public void Dispose()
         {
-            this.Finalize();
+            this.UnadviseAll();
             GC.SuppressFinalize(this);
         }
     }

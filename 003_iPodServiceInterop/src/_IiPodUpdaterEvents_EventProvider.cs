@@ -35,7 +35,7 @@ namespace iPodServiceInterop
 
         public void Dispose()
         {
-            this.Finalize();
+            this.UnadviseAll();
             GC.SuppressFinalize(this);
         }
     }

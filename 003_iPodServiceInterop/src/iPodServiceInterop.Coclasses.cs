@@ -22,7 +22,13 @@ namespace iPodServiceInterop
 
     internal sealed partial class _IiPodManagerEvents_EventProvider
     {
-        private void Finalize()
+        ~_IiPodManagerEvents_EventProvider()
+        {
+            // A finalizer must not throw: a service that has gone away fails the Unadvise.
+            try { this.UnadviseAll(); } catch (Exception) { }
+        }
+
+        private void UnadviseAll()
         {
             lock (this)
             {
@@ -32,13 +38,20 @@ namespace iPodServiceInterop
                     this.m_ConnectionPoint.Unadvise(helper.m_dwCookie);
                 Marshal.ReleaseComObject(this.m_ConnectionPoint);
                 this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
             }
         }
     }
 
     internal sealed partial class _IiPodUpdaterEvents_EventProvider
     {
-        private void Finalize()
+        ~_IiPodUpdaterEvents_EventProvider()
+        {
+            // A finalizer must not throw: a service that has gone away fails the Unadvise.
+            try { this.UnadviseAll(); } catch (Exception) { }
+        }
+
+        private void UnadviseAll()
         {
             lock (this)
             {
@@ -48,6 +61,7 @@ namespace iPodServiceInterop
                     this.m_ConnectionPoint.Unadvise(helper.m_dwCookie);
                 Marshal.ReleaseComObject(this.m_ConnectionPoint);
                 this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
             }
         }
     }
