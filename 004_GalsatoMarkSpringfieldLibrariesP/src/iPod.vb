@@ -346,9 +346,10 @@ Public Class iPod
                             End Select
                         End If
                     End While
-                    myfile.Close()
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Finally
+                    If myfile IsNot Nothing Then myfile.Close()
                 End Try
             End If
             ' Reached when SysInfo is missing, unreadable or names no known model.
@@ -382,7 +383,7 @@ Public Class iPod
     ''' <summary>
     ''' Asks the helper service for the device's checkpoint data and extracts the SerialNumber
     ''' string from it. Returns "" when the service is not running, no device has this drive letter,
-    ''' the key has no string value, or the outer Try fails.
+    ''' the key is missing or has no string value, or the outer Try fails.
     ''' </summary>
     Private Function GetiPodSerialNumberFromiTunes(ByVal iPodDriveLetter As String) As String
         Dim SerialNumber As String = ""
@@ -420,27 +421,31 @@ Public Class iPod
                             Dim Checkpointinfo As String = ""
                             Dim DeviceData() As SByte
                             Dim y As Integer
+                            Dim polls As Integer = 0
+                            ' The data is polled afresh, a tenth of a second apart, until it holds the
+                            ' key; after ten polls the serial number stays "".
                             Do
+                                If polls > 0 Then Threading.Thread.Sleep(100)
+                                polls += 1
+                                Checkpointinfo = ""
                                 Devices.GetCheckpointData(DeviceID, DeviceData)
                                 For Each sb As SByte In DeviceData
                                     If sb.ToString <> "0" Then
                                         ' Zero bytes are dropped and every other byte becomes one
-                                        ' character. A negative byte makes Convert.ToChar throw,
-                                        ' which lands in the general Catch and restarts the whole
-                                        ' attempt.
-                                        Checkpointinfo &= Convert.ToChar(sb).ToString
+                                        ' character; a negative byte is read as its unsigned value.
+                                        Checkpointinfo &= Convert.ToChar(sb And &HFF).ToString
                                     End If
                                 Next
                                 Checkpointinfo = Checkpointinfo.Trim
                                 y = Checkpointinfo.IndexOf("<key>SerialNumber</key>")
-                            Loop While Checkpointinfo.Length = 0 Or y = -1
+                            Loop While (Checkpointinfo.Length = 0 Or y = -1) And polls < 10
                             If y > -1 Then
                                 ' y + 8 skips the eight characters of "<string>". For
                                 ' "<key>SerialNumber</key><string>AB12</string>" the result is
                                 ' "AB12".
                                 y = Checkpointinfo.IndexOf("<string>", y + 1)
                                 If y > 0 Then
-                                    Dim z As Short = Checkpointinfo.IndexOf("</string>", y + 1I)
+                                    Dim z As Integer = Checkpointinfo.IndexOf("</string>", y + 1I)
                                     If z > 0 Then
                                         SerialNumber = Checkpointinfo.Substring(y + 8, z - y - 8)
                                     End If
@@ -568,11 +573,12 @@ Public Class iPod
                 Dim sysinfofile As String = iPodDriveLetter & "iPod_Control\iTunes\DeviceInfo"
                 Dim found As Boolean = False
                 If System.IO.File.Exists(sysinfofile) Then
+                    Dim myfile As System.IO.FileStream = Nothing
                     Try
                         ' A FileStream opened with only a FileMode requests read and write access.
-                        ' If opening or reading fails, the error is swallowed and the next source
-                        ' is tried.
-                        Dim myfile As New System.IO.FileStream(sysinfofile, System.IO.FileMode.Open)
+                        ' If opening or reading fails, the file is closed, the error is swallowed and
+                        ' the next source is tried.
+                        myfile = New System.IO.FileStream(sysinfofile, System.IO.FileMode.Open)
                         Dim binfile As New System.IO.BinaryReader(myfile, System.Text.Encoding.Unicode)
                         ' The file starts with a little-endian UInt16 character count followed by
                         ' that many UTF-16 characters. Bytes 03 00 41 00 42 00 43 00 give "ABC".
@@ -583,6 +589,7 @@ Public Class iPod
                         myresult = DeviceName
                         found = True
                     Catch
+                        If myfile IsNot Nothing Then myfile.Close()
                     End Try
                 End If
                 If Not found Then
