@@ -371,12 +371,12 @@ Public Class MusicTransfer
 
                                 If organizeBySize Then
                                     LogFile.WriteDebugLog("in orgbysize")
-                                    ' A new disk starts when this song would bring the current one
-                                    ' to or past the limit, and the song then counts as the first
-                                    ' item on it. Example with the 681984000 default: 650000000
-                                    ' already used plus a 40000000 song reaches 690000000, so the
-                                    ' song goes to the next disk with 40000000 counted.
-                                    If currentDiskSizeCheck + thisSize >= organizeSize Then
+                                    ' A new disk starts when this song would bring the current,
+                                    ' non-empty one to or past the limit, and the song then counts
+                                    ' as the first item on it. Example with the 681984000 default:
+                                    ' 650000000 already used plus a 40000000 song reaches 690000000,
+                                    ' so the song goes to the next disk with 40000000 counted.
+                                    If currentDiskSizeCheck > 0 AndAlso currentDiskSizeCheck + thisSize >= organizeSize Then
                                         currentDiskSize += 1
                                         currentDiskSizeCheck = 0.0
                                     End If

@@ -73,9 +73,9 @@ Public Class Parameters
                 Dim driveName As String = destPath.Substring(0, 2)
                 Try
                     Dim bytesAvailable, totalBytes, totalFree As Int64
-                    ' The Boolean result is not checked; only an exception from the call reaches
-                    ' the Catch, and then the drive is shown as unknown.
+                    ' A failed call, like an exception from it, shows the drive as unknown.
                     Dim ret As Integer = CInt(Parameters.GetDiskFreeSpaceEx(driveName, bytesAvailable, totalBytes, totalFree))
+                    If ret = 0 Then Throw New System.IO.DriveNotFoundException(driveName)
                     spaceAvailable = bytesAvailable
                 Catch ex As Exception
                     ' MaxValue makes the later "newSpace <= reqSpace" check pass, so no space

@@ -188,7 +188,8 @@ Partial Public Class PlaylistTransfer
             Libraries.PluginLibrary.LogFile.WriteLog("ExportPlaylist.GetPlayllistSongs", _
                                                          ex.Message, True, True)
 
-            Return Nothing
+            ' No songs, so the export goes on with the next playlist.
+            Return New DataTable
 
         End Try
 
