@@ -423,13 +423,14 @@ Public Class iPod
                             Dim y As Integer
                             Dim polls As Integer = 0
                             ' The data is polled afresh, a tenth of a second apart, until it holds the
-                            ' key; after ten polls the serial number stays "".
+                            ' key; missing data counts as empty, and after ten polls the serial number
+                            ' stays "".
                             Do
                                 If polls > 0 Then Threading.Thread.Sleep(100)
                                 polls += 1
                                 Checkpointinfo = ""
                                 Devices.GetCheckpointData(DeviceID, DeviceData)
-                                For Each sb As SByte In DeviceData
+                                For Each sb As SByte In If(DeviceData, New SByte() {})
                                     If sb.ToString <> "0" Then
                                         ' Zero bytes are dropped and every other byte becomes one
                                         ' character; a negative byte is read as its unsigned value.
