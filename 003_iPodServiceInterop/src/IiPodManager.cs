@@ -6,13 +6,13 @@ using System.Runtime.InteropServices;
 namespace iPodServiceInterop
 {
     /// <summary>
-    /// Declared members must stay in this exact order with these exact signatures. Flags 4160 mark
+    /// Declared members must stay in this exact order with these exact signatures. The flags mark
     /// the interface as dual and dispatchable, so calls go through the vtable in declaration order.
     /// Inserting, removing or reordering a method sends calls to the wrong native slot.
     /// </summary>
     [ComImport]
     [Guid("31E3FBAF-C200-4776-9DBF-45226765CF4D")]
-    [TypeLibType(4160)]
+    [TypeLibType(TypeLibTypeFlags.FDispatchable | TypeLibTypeFlags.FDual)]
     public interface IiPodManager
     {
         /// <summary>

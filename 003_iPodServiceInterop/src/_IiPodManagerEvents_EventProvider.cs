@@ -23,10 +23,10 @@ namespace iPodServiceInterop
             // Interface ID of the event interface whose connection point is requested from the
             // container.
             Guid riid = new Guid(new byte[] { 
-                0x72, 0xb9, 0x56, 0x4d, 0x59, 130, 0x33, 0x48, 0x9a, 0xb2, 0x54, 0x39, 0x62, 0xf5, 0xcf, 0x5b
+                0x72, 0xb9, 0x56, 0x4d, 0x59, 0x82, 0x33, 0x48, 0x9a, 0xb2, 0x54, 0x39, 0x62, 0xf5, 0xcf, 0x5b
              });
             this.m_ConnectionPointContainer.FindConnectionPoint(ref riid, out ppCP);
-            this.m_ConnectionPoint = (UCOMIConnectionPoint)ppCP;
+            this.m_ConnectionPoint = ppCP;
             this.m_aEventSinkHelpers = new ArrayList();
         }
 

@@ -17,10 +17,10 @@ namespace iPodServiceInterop
         {
             UCOMIConnectionPoint ppCP = null;
             Guid riid = new Guid(new byte[] { 
-                0x4c, 0xad, 0x1a, 0x7a, 0x17, 0xa4, 0x9c, 0x43, 0x93, 0x18, 214, 0xbd, 0xc6, 0x3f, 0xa4, 0x6a
+                0x4c, 0xad, 0x1a, 0x7a, 0x17, 0xa4, 0x9c, 0x43, 0x93, 0x18, 0xd6, 0xbd, 0xc6, 0x3f, 0xa4, 0x6a
              });
             this.m_ConnectionPointContainer.FindConnectionPoint(ref riid, out ppCP);
-            this.m_ConnectionPoint = (UCOMIConnectionPoint)ppCP;
+            this.m_ConnectionPoint = ppCP;
             this.m_aEventSinkHelpers = new ArrayList();
         }
 

@@ -10,7 +10,7 @@ namespace iPodServiceInterop
 	[Guid("063D34A4-BF84-4B8D-B699-E8CA06504DDE")]
 	[ComImport]
 	[ClassInterface(ClassInterfaceType.None)]
-	[TypeLibType(2)]
+	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
 	public class ItunesServiceClass : IItunesService, ItunesService
 	{
 		/// <summary>

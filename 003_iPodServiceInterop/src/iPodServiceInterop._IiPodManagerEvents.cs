@@ -7,10 +7,10 @@ namespace iPodServiceInterop
 	/// Dispatch-only event interface; the service calls members by DispId, so those numbers must
 	/// stay fixed.
 	/// </summary>
-	[TypeLibType(4096)]
+	[TypeLibType(TypeLibTypeFlags.FDispatchable)]
 	[Guid("4D56B972-8259-4833-9AB2-543962F5CF5B")]
 	[ComImport]
-	[InterfaceType(2)]
+	[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
 	public interface _IiPodManagerEvents
 	{
 		/// <summary>

@@ -72,7 +72,7 @@ namespace iPodServiceInterop {
     /// </summary>
     [ComImport()]
     [Guid("BE2617AA-4914-45C0-925B-1F3F1DF8007D")]
-    [TypeLibType(((short)4160))]
+    [TypeLibType(TypeLibTypeFlags.FDispatchable | TypeLibTypeFlags.FDual)]
     public interface IItunesDevices {
         [DispId(1)]
         void FindFirstDevice([Out()] out int pDevHandle);
@@ -161,7 +161,7 @@ namespace iPodServiceInterop {
 
     [ComImport()]
     [Guid("0F6FFB0D-DDD3-407A-8349-7EC794720C60")]
-    [TypeLibType(((short)4160))]
+    [TypeLibType(TypeLibTypeFlags.FDispatchable | TypeLibTypeFlags.FDual)]
     public interface IItunesHelper {
         [DispId(1)]
         void InformDeviceNeedReformat([In()] int hDevice, [In()] EItunesDeviceClass devClass, [In(), MarshalAs(UnmanagedType.BStr)] string bstrUpdaterPath);
@@ -172,7 +172,7 @@ namespace iPodServiceInterop {
 
     [ComImport()]
     [Guid("06D8E935-BF1A-4BB8-99C7-11A2D0ABD238")]
-    [TypeLibType(((short)4160))]
+    [TypeLibType(TypeLibTypeFlags.FDispatchable | TypeLibTypeFlags.FDual)]
     public interface IItunesService {
         /// <summary>
         /// The cookie returned here identifies this client; Logout and GetItunesDevices take it, so
@@ -196,7 +196,7 @@ namespace iPodServiceInterop {
 
     [ComImport()]
     [Guid("C337768E-D57C-4FC3-BED8-08FA9E892C6B")]
-    [TypeLibType(((short)4160))]
+    [TypeLibType(TypeLibTypeFlags.FDispatchable | TypeLibTypeFlags.FDual)]
     public interface IItunesServiceCallback {
         /// <summary>
         /// These DispIds are large fixed values; changing them breaks the match with calls made by
@@ -262,30 +262,30 @@ namespace iPodServiceInterop {
         /// Events with no handler attached are dropped silently; the same applies to the other void
         /// events below.
         /// </summary>
-        public void OnLockStatusChanged(int a, int b) {
+        public void OnLockStatusChanged(int status, int HIPOD) {
             if ((this.m_OnLockStatusChangedDelegate != null)) {
-                this.m_OnLockStatusChangedDelegate(a, b);
+                this.m_OnLockStatusChangedDelegate(status, HIPOD);
             }
         }
 
-        public void OniPodStatusChanged(int a, int b, int c) {
+        public void OniPodStatusChanged(int HIPOD, int status, int homeAppID) {
             if ((this.m_OniPodStatusChangedDelegate != null)) {
-                this.m_OniPodStatusChangedDelegate(a, b, c);
+                this.m_OniPodStatusChangedDelegate(HIPOD, status, homeAppID);
             }
         }
 
-        public void OnDBChanged(int a, int b, int c, int d) {
+        public void OnDBChanged(int HDB, int changingApp, int notification, int handleToModifiedData) {
             if ((this.m_OnDBChangedDelegate != null)) {
-                this.m_OnDBChangedDelegate(a, b, c, d);
+                this.m_OnDBChangedDelegate(HDB, changingApp, notification, handleToModifiedData);
             }
         }
 
         /// <summary>
-        /// The handler may replace e, and the ref passes that value back to the caller.
+        /// The handler may replace pReserveVar, and the ref passes that value back to the caller.
         /// </summary>
-        public int OnAddTrackStatus(int a, int b, int c, int d, ref object e) {
+        public int OnAddTrackStatus(int HDB, int queueID, int status, int param, ref object pReserveVar) {
             if ((this.m_OnAddTrackStatusDelegate != null)) {
-                return this.m_OnAddTrackStatusDelegate(a, b, c, d, ref e);
+                return this.m_OnAddTrackStatusDelegate(HDB, queueID, status, param, ref pReserveVar);
             }
             return 0;
         }
