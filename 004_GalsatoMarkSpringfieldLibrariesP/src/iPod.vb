@@ -261,7 +261,7 @@ Public Class iPod
             .Add("A954", "shuffle2G-orange", "1GB", "XR1")
         End With
 
-        Dim iff As String
+        Dim bracketText As String
         Dim sysinfofile As String
         Dim lstrLine As String
         Dim loc As Integer
@@ -289,15 +289,15 @@ Public Class iPod
                             ' (bar)" becomes "Foo ".
                             If mydata.IndexOf("(") > -1 AndAlso mydata.IndexOf(")") > 0 Then
                                 loc = mydata.IndexOf("(")
-                                iff = mydata.Substring(loc + 1)
+                                bracketText = mydata.Substring(loc + 1)
                                 mydata = mydata.Substring(0, loc)
-                                loc = iff.IndexOf(")")
-                                iff = iff.Substring(0, loc)
+                                loc = bracketText.IndexOf(")")
+                                bracketText = bracketText.Substring(0, loc)
                             Else
-                                iff = mydata
+                                bracketText = mydata
                             End If
                             If mydata.StartsWith("0x") Then
-                                mydata = iff
+                                mydata = bracketText
                             End If
                             ' Keys are matched exactly and unknown keys are ignored. A key that
                             ' appears twice keeps its last value.
@@ -431,7 +431,7 @@ Public Class iPod
                                 Checkpointinfo = ""
                                 Devices.GetCheckpointData(DeviceID, DeviceData)
                                 For Each sb As SByte In If(DeviceData, New SByte() {})
-                                    If sb.ToString <> "0" Then
+                                    If sb <> 0 Then
                                         ' Zero bytes are dropped and every other byte becomes one
                                         ' character; a negative byte is read as its unsigned value.
                                         Checkpointinfo &= Convert.ToChar(sb And &HFF).ToString
@@ -446,7 +446,7 @@ Public Class iPod
                                 ' "AB12".
                                 y = Checkpointinfo.IndexOf("<string>", y + 1)
                                 If y > 0 Then
-                                    Dim z As Integer = Checkpointinfo.IndexOf("</string>", y + 1I)
+                                    Dim z As Integer = Checkpointinfo.IndexOf("</string>", y + 1)
                                     If z > 0 Then
                                         SerialNumber = Checkpointinfo.Substring(y + 8, z - y - 8)
                                     End If
@@ -583,7 +583,7 @@ Public Class iPod
                         Dim binfile As New System.IO.BinaryReader(myfile, System.Text.Encoding.Unicode)
                         ' The file starts with a little-endian UInt16 character count followed by
                         ' that many UTF-16 characters. Bytes 03 00 41 00 42 00 43 00 give "ABC".
-                        Dim stringlength As Integer = Convert.ToInt32(binfile.ReadUInt16)
+                        Dim stringlength As Integer = binfile.ReadUInt16
                         Dim DeviceName As String = New String(binfile.ReadChars(stringlength))
                         binfile.Close()
                         myfile.Close()
@@ -599,8 +599,7 @@ Public Class iPod
                         Dim dt As DataTable = db.GetPlaylistTable
                         ' An empty playlist table throws here, and the code falls through to the
                         ' volume label.
-                        Dim r As String = dt.Rows(0)("name")
-                        myresult = r
+                        myresult = dt.Rows(0)("name")
                         found = True
                     Catch
                     End Try
@@ -608,8 +607,8 @@ Public Class iPod
                 If Not found Then ' get device name information if you can
                     Dim volName As New System.Text.StringBuilder(50)
                     Dim fSysName As New System.Text.StringBuilder(25)
-                    Dim serNum As UInt32 = Convert.ToUInt32(0)
-                    Dim maxCompLen As UInt32 = Convert.ToUInt32(0)
+                    Dim serNum As UInt32 = 0
+                    Dim maxCompLen As UInt32 = 0
                     Dim fSysFlags As UInt32
                     ' GetVolumeInformation needs a root path with a trailing backslash. Its result
                     ' is not checked, so on failure the buffer stays empty and "" is returned.
