@@ -52,7 +52,7 @@ Public Class Parameters
             songSize += Long.Parse(dr("size").ToString)
         Next
         ' Bytes to MB, e.g. 5,242,880 bytes gives 5.00 MB.
-        Dim reqSpace As Double = (Convert.ToDouble(songSize) / Convert.ToDouble(1024)) / Convert.ToDouble(1024)
+        Dim reqSpace As Double = songSize / 1024 / 1024
         Dim numSongs As Integer = Me.SongTable.Rows.Count
         Me.lblRequiredSpace.Text = reqSpace.ToString("#,##0.00") + " MB" & _
         " (" & numSongs.ToString & " " & Me.textRes.GetString("TXT_SONGS") & ")"
@@ -87,7 +87,7 @@ Public Class Parameters
         End If
 
         If unknownDrive = False Then
-            Dim spaceAvailableMB As Double = (Convert.ToDouble(spaceAvailable) / Convert.ToDouble(1024)) / Convert.ToDouble(1024)
+            Dim spaceAvailableMB As Double = spaceAvailable / 1024 / 1024
             Me.lblAvailableSpace.Text = spaceAvailableMB.ToString("#,##0.00") + " MB"
             ' Equal space counts as not enough, matching the <= test in btnTransfer_Click.
             If spaceAvailable > Me.requiredSpace Then

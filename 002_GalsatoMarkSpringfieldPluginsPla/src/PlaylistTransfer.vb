@@ -227,7 +227,7 @@ Partial Public Class PlaylistTransfer
 
             For Each lvwItem As ListViewItem In lvwPlaylist.CheckedItems
 
-                Dim strPlaylistName As String = lvwItem.SubItems(0).Text.ToString
+                Dim strPlaylistName As String = lvwItem.SubItems(0).Text
                 ' The playlist index is read back from the second column, so GetiPodPlaylists
                 ' must keep adding it as subitem 1. A non-numeric value throws here, and the
                 ' outer Catch then ends the export of every remaining playlist.
