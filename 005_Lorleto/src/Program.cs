@@ -315,7 +315,6 @@ namespace Lorleto
                 ServiceController sc = new ServiceController();
                 sc.MachineName = ".";
                 sc.ServiceName = "iPodService";
-                String status = sc.Status.ToString();
                 if (sc.Status != ServiceControllerStatus.Running)
                 {
                     sc.Start();
