@@ -246,33 +246,30 @@ namespace iPodServiceInterop
         void U_GetProgressStatus(ref uint pdwDone, ref uint pdwTotal);
         [DispId(20), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void U_GetDriveLetter(ref uint pchar);
-        /// <summary>
-        /// DispIds from here on are written in hex; 0x15 follows 20 with no gap.
-        /// </summary>
-        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x15)]
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(21)]
         void U_NotifyUpdateComplete([In, ComAliasName("iPodServiceInterop.HIPOD")] int HIPOD);
-        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x16)]
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(22)]
         void U_iPodGetHWVersion(ref uint pVersion);
         /// <summary>
         /// Six VARIANT in/out slots whose meaning depends on param; unused slots still have to be
         /// passed by reference.
         /// </summary>
-        [DispId(0x17), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        [DispId(23), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void U_Execute([In] uint param, [MarshalAs(UnmanagedType.Struct)] ref object pvar1, [MarshalAs(UnmanagedType.Struct)] ref object pvar2, [MarshalAs(UnmanagedType.Struct)] ref object pvar3, [MarshalAs(UnmanagedType.Struct)] ref object pvar4, [MarshalAs(UnmanagedType.Struct)] ref object pvar5, [MarshalAs(UnmanagedType.Struct)] ref object pvar6);
         /// <summary>
         /// The Ex forms of format and MBR write add dwFlags and dwFirmwareSectors to the base
         /// arguments of U_formatFAT32 and U_WriteMBR.
         /// </summary>
-        [DispId(0x18), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        [DispId(24), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void U_formatFAT32Ex([In] uint dwFlags, [In] uint dwType, [In] uint dwStart, [In] uint dwFirmwareSectors);
-        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x19)]
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(25)]
         void U_WriteMBREx([In] uint dwFlags, [In] uint dwType, [In] uint dwStart, [In] uint dwFirmwareSectors);
         /// <summary>
         /// Returns a BSTR that the marshaller converts to a managed string; call it after a failing
         /// U_ call to get the message text.
         /// </summary>
         [return: MarshalAs(UnmanagedType.BStr)]
-        [DispId(0x1a), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        [DispId(26), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         string U_GetLastErrorMsg();
     }
 }
